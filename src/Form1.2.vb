@@ -54,12 +54,15 @@ Partial Public Class Form1
     Private currentPos As Integer
     Private currentPosOld As Integer
     Private remnantForceAfterBump As Integer
+    Private turnStepLimit As Integer
     Private komaLane As Integer
+    Private komaLaneCntrl As Integer
     Private komaLaneOfMe As Integer
     Private newlyFromDifferentLane1 As Boolean
     Private newlyFromDifferentLane2 As Boolean
     Private newlyFromDifferentLane3 As Boolean
     Private whichCharOnMotion As Byte
+    Private whichCharOnMotionCntrl As Byte
     Private totalShots As Integer   ' total number of koma shots meaning the number of mouse clicks
     ''' <summary>
     ''' Per-shot event flags. They are set before pictureRefresh, which plays the matching sounds
@@ -403,23 +406,23 @@ Partial Public Class Form1
     ''' the value. Each handler sets the value outright, so repeated clicks on one button change
     ''' nothing.
     ''' </summary>
-    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
         shotFactor = 1
         Label8.Text = Convert.ToString(shotFactor)
     End Sub
-    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
         shotFactor = 2
         Label8.Text = Convert.ToString(shotFactor)
     End Sub
-    Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
         shotFactor = 3
         Label8.Text = Convert.ToString(shotFactor)
     End Sub
-    Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click
         shotFactor = 4
         Label8.Text = Convert.ToString(shotFactor)
     End Sub
-    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         shotFactor = 5
         Label8.Text = Convert.ToString(shotFactor)
     End Sub
@@ -427,15 +430,15 @@ Partial Public Class Form1
     ''' Button5, Button4 and Button3 set the recoil to 1, 2 and 3. Convert.ToString on a Single of
     ''' 2.0 gives "2", matching the "1" the reset writes to Label7.
     ''' </summary>
-    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         recoilFactor = 1.0
         Label7.Text = Convert.ToString(recoilFactor)
     End Sub
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         recoilFactor = 2.0
         Label7.Text = Convert.ToString(recoilFactor)
     End Sub
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         recoilFactor = 3.0
         Label7.Text = Convert.ToString(recoilFactor)
     End Sub
@@ -446,7 +449,7 @@ Partial Public Class Form1
     ''' 37 for lane 1, 0 to 23 for lane 2, 0 to 15 for lane 3), or the assignment throws
     ''' IndexOutOfRangeException.
     ''' </summary>
-    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         ' Reset all
         Dim hold As Integer
         Dim hold2 As Integer
