@@ -569,6 +569,44 @@ Partial Public Class Form1
         isWarped = False
     End Sub
     ''' <summary>
+    ''' Makes the cells of the three lanes, one PictureBox a cell and one row a lane (lane 1 on
+    ''' top), sets the start layout, then builds the start board through the reset button.
+    ''' </summary>
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ReDim dispElem(37)
+        ReDim disp2Elem(23)
+        ReDim disp3Elem(15)
+        ReDim bufferElem(37)
+        ReDim buffer2Elem(23)
+        ReDim buffer3Elem(15)
+        makeLane(dispElem, 10)
+        makeLane(disp2Elem, 46)
+        makeLane(disp3Elem, 82)
+        ' Each value stays inside its own lane, no two share a cell, none is on lane 1 cell 0 where
+        ' the koma starts, and no warp is on its lane's last cell.
+        token1_initialPos = 5
+        holePos = 20
+        warp11Pos = 12
+        warp12Pos = 28
+        token2_initialPos = 4
+        hole2Pos = 16
+        warp21Pos = 10
+        token3_initialPos = 3
+        hole3Pos = 11
+        warp31Pos = 7
+        Button6_Click(Me, EventArgs.Empty)
+    End Sub
+    Private Sub makeLane(ByVal lane() As spotDetail, ByVal top As Integer)
+        Dim hold As Integer
+        For hold = 0 To lane.Length - 1
+            lane(hold).dispChar = New System.Windows.Forms.PictureBox()
+            ' Under Mono an asynchronous load would still be running at the next Load() and throw.
+            lane(hold).dispChar.WaitOnLoad = True
+            lane(hold).dispChar.SetBounds(12 + hold * 26, top, 24, 24)
+            Controls.Add(lane(hold).dispChar)
+        Next hold
+    End Sub
+    ''' <summary>
     ''' One board cell: its PictureBox and a flag for each thing that can be on it. Because this is
     ''' a Structure, each array element holds its own flags and is changed in place through the
     ''' index. Copying an element copies the flags, but the copy's dispChar still refers to the same
