@@ -443,6 +443,23 @@ Partial Public Class Form1
         Label7.Text = Convert.ToString(recoilFactor)
     End Sub
     ''' <summary>
+    ''' Starts one shot: the die times the strength is the force, the koma moves first on its own
+    ''' lane, and Timer1_Tick moves the pieces until the force is spent or a token drops in.
+    ''' </summary>
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        Dim dice As Integer
+        dice = CInt(Int(6 * Rnd())) + 1
+        Label44.Text = Convert.ToString(dice)
+        shotForce = dice * shotFactor
+        Label2.Text = Convert.ToString(shotForce)
+        totalShots = totalShots + 1
+        Label4.Text = Convert.ToString(totalShots)
+        ' A token's warp rewrites komaLane, so the koma's own lane is taken back here.
+        komaLane = komaLaneOfMe
+        whichCharOnMotion = 1
+        Timer1.Enabled = True
+    End Sub
+    ''' <summary>
     ''' Rebuilds the starting board. It clears every flag in the display and buffer arrays, places
     ''' the koma, tokens, holes and warps, repaints everything, then stores that layout as the
     ''' baseline. The position fields read here must already hold indices inside their lanes (0 to
@@ -594,6 +611,7 @@ Partial Public Class Form1
         token3_initialPos = 3
         hole3Pos = 11
         warp31Pos = 7
+        Randomize()
         Button6_Click(Me, EventArgs.Empty)
     End Sub
     Private Sub makeLane(ByVal lane() As spotDetail, ByVal top As Integer)
