@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 Public Class Form1Tests
 
     Private Shared Sub Click(form As Form1, name As String)
