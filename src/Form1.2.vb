@@ -46,7 +46,7 @@ Partial Public Class Form1
     ''' Set to a whole number from 1 to 5 by the strength buttons, and to 1 on reset.
     ''' </summary>
     Private shotFactor As Integer
-    Private shotForce As Integer
+    Private shotForce As Single
     ''' <summary>
     ''' Set to 1.0, 2.0 or 3.0 by the recoil buttons, and to 1.0 on reset.
     ''' </summary>

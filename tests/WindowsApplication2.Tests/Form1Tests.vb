@@ -50,7 +50,7 @@ Public Class Form1Tests
         SetField(form, "token1Pos", cell)
         SetField(form, "token1PosOld", cell)
         SetField(form, "whichCharOnMotion", CByte(2))
-        SetField(form, "shotForce", 3)
+        SetField(form, "shotForce", 3.0F)
         Tick(form)
     End Sub
 
@@ -105,7 +105,7 @@ Public Class Form1Tests
             form.Show()
             Click(form, "Button8")
             Click(form, "Button4")
-            SetField(form, "shotForce", 1)
+            SetField(form, "shotForce", 1.0F)
             Tick(form)
             Assert.Equal("empty.jpg", Lane(form, "dispElem")(0).dispChar.ImageLocation)
             Click(form, "Button6")
@@ -141,10 +141,10 @@ Public Class Form1Tests
             form.Show()
             Click(form, "Button4")
             PlaceKoma(form, CInt(Field(form, "token1_initialPos")) - 1)
-            SetField(form, "shotForce", 10)
+            SetField(form, "shotForce", 10.0F)
             Tick(form)
             ' 10 times recoil 2 on the hit, less recoil - 1 for the hit, less 1 for the step.
-            Assert.Equal(18, Field(form, "shotForce"))
+            Assert.Equal(18.0F, Field(form, "shotForce"))
             Assert.Equal(CByte(2), Field(form, "whichCharOnMotion"))
             Dim koma = CInt(Field(form, "currentPos"))
             Tick(form)
@@ -155,18 +155,36 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub ChainOfHitsWithRecoilThreeRunsPastAnIntegerForceUntilReset()
+        Using form As New Form1()
+            form.Show()
+            Click(form, "Button3")
+            PlaceKoma(form, CInt(Field(form, "token1_initialPos")) - 1)
+            Click(form, "Button1")
+            SetField(form, "shotForce", 30.0F)
+            For ticks = 1 To 800
+                Tick(form)
+            Next
+            Assert.True(CSng(Field(form, "shotForce")) > Integer.MaxValue)
+            Click(form, "Button6")
+            Tick(form)
+            Assert.False(Running(form))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WarpTakesAPieceWithForceThreeOrLessToTheOtherLane()
         Using form As New Form1()
             form.Show()
             Dim warp = CInt(Field(form, "warp11Pos"))
             PlaceKoma(form, warp - 1)
-            SetField(form, "shotForce", 4)
+            SetField(form, "shotForce", 4.0F)
             Tick(form)
             Assert.Equal(1, Field(form, "komaLane"))
             Assert.Equal(warp, Field(form, "currentPos"))
             Click(form, "Button6")
             PlaceKoma(form, warp - 1)
-            SetField(form, "shotForce", 3)
+            SetField(form, "shotForce", 3.0F)
             Tick(form)
             Assert.Equal(2, Field(form, "komaLane"))
             Assert.Equal(Field(form, "warp21Pos"), Field(form, "currentPos"))
@@ -202,7 +220,7 @@ Public Class Form1Tests
         Using form As New Form1()
             form.Show()
             PlaceKoma(form, CInt(Field(form, "warp11Pos")) - 1)
-            SetField(form, "shotForce", 1)
+            SetField(form, "shotForce", 1.0F)
             Tick(form)
             ' A token's warp back into lane 1 rewrites komaLane and leaves that token in motion.
             SetField(form, "komaLane", 1)
