@@ -232,7 +232,7 @@ Partial Public Class Form1
                 bplusposition3 = bplusposition3 + 1
             End If
         Next hold3
-        For hold = 0 To bplusposition + 1
+        For hold = 0 To bplusposition - 1
             ' Unlike the initial repaint, the empty test here also needs the hole and warp flags
             ' false, so at most one board-feature image loads per cell.
             If ((dispElem(elemToChange(hold)).komaIsHere = False) And (dispElem(elemToChange(hold)).token1IsHere = False) And (dispElem(elemToChange(hold)).token2IsHere = False) And (dispElem(elemToChange(hold)).token3IsHere = False) And (dispElem(elemToChange(hold)).holeIsHere = False) And (dispElem(elemToChange(hold)).warpIsHere = False) And (dispElem(elemToChange(hold)).warp2IsHere = False)) Then
@@ -271,7 +271,7 @@ Partial Public Class Form1
                 dispElem(elemToChange(hold)).dispChar.Load()
             End If
         Next hold
-        For hold2 = 0 To bplusposition2 + 1
+        For hold2 = 0 To bplusposition2 - 1
             If ((disp2Elem(elem2ToChange(hold2)).komaIsHere = False) And (disp2Elem(elem2ToChange(hold2)).token1IsHere = False) And (disp2Elem(elem2ToChange(hold2)).token2IsHere = False) And (disp2Elem(elem2ToChange(hold2)).token3IsHere = False) And (disp2Elem(elem2ToChange(hold2)).holeIsHere = False) And (disp2Elem(elem2ToChange(hold2)).warpIsHere = False) And (disp2Elem(elem2ToChange(hold2)).warp2IsHere = False)) Then
                 disp2Elem(elem2ToChange(hold2)).dispChar.ImageLocation = "empty.jpg"
                 disp2Elem(elem2ToChange(hold2)).dispChar.Load()
@@ -301,7 +301,7 @@ Partial Public Class Form1
                 disp2Elem(elem2ToChange(hold2)).dispChar.Load()
             End If
         Next hold2
-        For hold3 = 0 To bplusposition3 + 1
+        For hold3 = 0 To bplusposition3 - 1
             If ((disp3Elem(elem3ToChange(hold3)).komaIsHere = False) And (disp3Elem(elem3ToChange(hold3)).token1IsHere = False) And (disp3Elem(elem3ToChange(hold3)).token2IsHere = False) And (disp3Elem(elem3ToChange(hold3)).token3IsHere = False) And (disp3Elem(elem3ToChange(hold3)).holeIsHere = False) And (disp3Elem(elem3ToChange(hold3)).warpIsHere = False) And (disp3Elem(elem3ToChange(hold3)).warp2IsHere = False)) Then
                 disp3Elem(elem3ToChange(hold3)).dispChar.ImageLocation = "empty.jpg"
                 disp3Elem(elem3ToChange(hold3)).dispChar.Load()

@@ -136,6 +136,27 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub TickRedrawsFiveChangedCellsInEachLane()
+        Using form As New Form1()
+            form.Show()
+            ' Five free cells of each lane gain a token between two redraws.
+            Dim laneNames = {"dispElem", "disp2Elem", "disp3Elem"}
+            Dim cells = {New Integer() {30, 31, 32, 33, 34}, New Integer() {17, 18, 19, 20, 21}, New Integer() {0, 1, 2, 4, 5}}
+            For lanes = 0 To 2
+                For Each cell In cells(lanes)
+                    Lane(form, laneNames(lanes))(cell).token1IsHere = True
+                Next
+            Next
+            Tick(form)
+            For lanes = 0 To 2
+                For Each cell In cells(lanes)
+                    Assert.Equal("token1.jpg", Lane(form, laneNames(lanes))(cell).dispChar.ImageLocation)
+                Next
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub HitHandsTheMotionToTheTokenAndScalesTheForceByTheRecoil()
         Using form As New Form1()
             form.Show()
