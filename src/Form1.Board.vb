@@ -471,9 +471,6 @@ Partial Public Class Form1
         Dim hold As Integer
         Dim hold2 As Integer
         Dim hold3 As Integer
-        Dim dummy As Integer
-        Dim dummy2 As Integer
-        Dim dummy3 As Integer
         Label25.Text = "Not yet in"
         totalNumOfHoleIn = 0
         Label44.Text = "undiced"
@@ -509,33 +506,33 @@ Partial Public Class Form1
             disp3Elem(hold3).warpIsHere = False
             disp3Elem(hold3).warp2IsHere = False
         Next hold3
-        For dummy = 0 To 37
-            bufferElem(dummy).komaIsHere = False
-            bufferElem(dummy).token1IsHere = False
-            bufferElem(dummy).token2IsHere = False
-            bufferElem(dummy).token3IsHere = False
-            bufferElem(dummy).holeIsHere = False
-            bufferElem(dummy).warpIsHere = False
-            bufferElem(dummy).warp2IsHere = False
-        Next dummy
-        For dummy2 = 0 To 23
-            buffer2Elem(dummy2).komaIsHere = False
-            buffer2Elem(dummy2).token1IsHere = False
-            buffer2Elem(dummy2).token2IsHere = False
-            buffer2Elem(dummy2).token3IsHere = False
-            buffer2Elem(dummy2).holeIsHere = False
-            buffer2Elem(dummy2).warpIsHere = False
-            buffer2Elem(dummy2).warp2IsHere = False
-        Next dummy2
-        For dummy3 = 0 To 15
-            buffer3Elem(dummy3).komaIsHere = False
-            buffer3Elem(dummy3).token1IsHere = False
-            buffer3Elem(dummy3).token2IsHere = False
-            buffer3Elem(dummy3).token3IsHere = False
-            buffer3Elem(dummy3).holeIsHere = False
-            buffer3Elem(dummy3).warpIsHere = False
-            buffer3Elem(dummy3).warp2IsHere = False
-        Next dummy3
+        For hold = 0 To 37
+            bufferElem(hold).komaIsHere = False
+            bufferElem(hold).token1IsHere = False
+            bufferElem(hold).token2IsHere = False
+            bufferElem(hold).token3IsHere = False
+            bufferElem(hold).holeIsHere = False
+            bufferElem(hold).warpIsHere = False
+            bufferElem(hold).warp2IsHere = False
+        Next hold
+        For hold2 = 0 To 23
+            buffer2Elem(hold2).komaIsHere = False
+            buffer2Elem(hold2).token1IsHere = False
+            buffer2Elem(hold2).token2IsHere = False
+            buffer2Elem(hold2).token3IsHere = False
+            buffer2Elem(hold2).holeIsHere = False
+            buffer2Elem(hold2).warpIsHere = False
+            buffer2Elem(hold2).warp2IsHere = False
+        Next hold2
+        For hold3 = 0 To 15
+            buffer3Elem(hold3).komaIsHere = False
+            buffer3Elem(hold3).token1IsHere = False
+            buffer3Elem(hold3).token2IsHere = False
+            buffer3Elem(hold3).token3IsHere = False
+            buffer3Elem(hold3).holeIsHere = False
+            buffer3Elem(hold3).warpIsHere = False
+            buffer3Elem(hold3).warp2IsHere = False
+        Next hold3
         ' The koma always restarts on cell 0 of lane 1, in step with komaLane = 1 above.
         dispElem(0).komaIsHere = True
         currentPos = 0
