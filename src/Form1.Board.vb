@@ -199,40 +199,40 @@ Partial Public Class Form1
     Public Sub pictureRefresh()
         ' dispElem holds the current image status as for hole, warp, token, koma movement and all.
         ' bufferElem holds the previous image status before the koma moves.   
-        Dim bplusposition As Integer
-        Dim bplusposition2 As Integer
-        Dim bplusposition3 As Integer
+        Dim elemToChangeCount As Integer
+        Dim elem2ToChangeCount As Integer
+        Dim elem3ToChangeCount As Integer
         Dim hold As Integer
         Dim hold2 As Integer
         Dim hold3 As Integer
         Dim elemToChange(5) As Integer  ' only 6 members can be processed for every shot.
         Dim elem2ToChange(5) As Integer
         Dim elem3ToChange(5) As Integer
-        bplusposition = 0
+        elemToChangeCount = 0
         For hold = 0 To 37
             ' A cell counts as changed only when the koma or a token flag differs from the buffer.
             ' Hole and warp flags are not compared, so a change to them alone never triggers a
             ' redraw here.
             If ((bufferElem(hold).komaIsHere <> dispElem(hold).komaIsHere) Or (bufferElem(hold).token1IsHere <> dispElem(hold).token1IsHere) Or (bufferElem(hold).token2IsHere <> dispElem(hold).token2IsHere) Or (bufferElem(hold).token3IsHere <> dispElem(hold).token3IsHere)) Then
-                elemToChange(bplusposition) = hold
-                bplusposition = bplusposition + 1
+                elemToChange(elemToChangeCount) = hold
+                elemToChangeCount = elemToChangeCount + 1
             End If
         Next hold
-        bplusposition2 = 0
+        elem2ToChangeCount = 0
         For hold2 = 0 To 23
             If ((buffer2Elem(hold2).komaIsHere <> disp2Elem(hold2).komaIsHere) Or (buffer2Elem(hold2).token1IsHere <> disp2Elem(hold2).token1IsHere) Or (buffer2Elem(hold2).token2IsHere <> disp2Elem(hold2).token2IsHere) Or (buffer2Elem(hold2).token3IsHere <> disp2Elem(hold2).token3IsHere)) Then
-                elem2ToChange(bplusposition2) = hold2
-                bplusposition2 = bplusposition2 + 1
+                elem2ToChange(elem2ToChangeCount) = hold2
+                elem2ToChangeCount = elem2ToChangeCount + 1
             End If
         Next hold2
-        bplusposition3 = 0
+        elem3ToChangeCount = 0
         For hold3 = 0 To 15
             If ((buffer3Elem(hold3).komaIsHere <> disp3Elem(hold3).komaIsHere) Or (buffer3Elem(hold3).token1IsHere <> disp3Elem(hold3).token1IsHere) Or (buffer3Elem(hold3).token2IsHere <> disp3Elem(hold3).token2IsHere) Or (buffer3Elem(hold3).token3IsHere <> disp3Elem(hold3).token3IsHere)) Then
-                elem3ToChange(bplusposition3) = hold3
-                bplusposition3 = bplusposition3 + 1
+                elem3ToChange(elem3ToChangeCount) = hold3
+                elem3ToChangeCount = elem3ToChangeCount + 1
             End If
         Next hold3
-        For hold = 0 To bplusposition - 1
+        For hold = 0 To elemToChangeCount - 1
             ' Unlike the initial repaint, the empty test here also needs the hole and warp flags
             ' false, so at most one board-feature image loads per cell.
             If ((dispElem(elemToChange(hold)).komaIsHere = False) And (dispElem(elemToChange(hold)).token1IsHere = False) And (dispElem(elemToChange(hold)).token2IsHere = False) And (dispElem(elemToChange(hold)).token3IsHere = False) And (dispElem(elemToChange(hold)).holeIsHere = False) And (dispElem(elemToChange(hold)).warpIsHere = False) And (dispElem(elemToChange(hold)).warp2IsHere = False)) Then
@@ -271,7 +271,7 @@ Partial Public Class Form1
                 dispElem(elemToChange(hold)).dispChar.Load()
             End If
         Next hold
-        For hold2 = 0 To bplusposition2 - 1
+        For hold2 = 0 To elem2ToChangeCount - 1
             If ((disp2Elem(elem2ToChange(hold2)).komaIsHere = False) And (disp2Elem(elem2ToChange(hold2)).token1IsHere = False) And (disp2Elem(elem2ToChange(hold2)).token2IsHere = False) And (disp2Elem(elem2ToChange(hold2)).token3IsHere = False) And (disp2Elem(elem2ToChange(hold2)).holeIsHere = False) And (disp2Elem(elem2ToChange(hold2)).warpIsHere = False) And (disp2Elem(elem2ToChange(hold2)).warp2IsHere = False)) Then
                 disp2Elem(elem2ToChange(hold2)).dispChar.ImageLocation = "empty.jpg"
                 disp2Elem(elem2ToChange(hold2)).dispChar.Load()
@@ -301,7 +301,7 @@ Partial Public Class Form1
                 disp2Elem(elem2ToChange(hold2)).dispChar.Load()
             End If
         Next hold2
-        For hold3 = 0 To bplusposition3 - 1
+        For hold3 = 0 To elem3ToChangeCount - 1
             If ((disp3Elem(elem3ToChange(hold3)).komaIsHere = False) And (disp3Elem(elem3ToChange(hold3)).token1IsHere = False) And (disp3Elem(elem3ToChange(hold3)).token2IsHere = False) And (disp3Elem(elem3ToChange(hold3)).token3IsHere = False) And (disp3Elem(elem3ToChange(hold3)).holeIsHere = False) And (disp3Elem(elem3ToChange(hold3)).warpIsHere = False) And (disp3Elem(elem3ToChange(hold3)).warp2IsHere = False)) Then
                 disp3Elem(elem3ToChange(hold3)).dispChar.ImageLocation = "empty.jpg"
                 disp3Elem(elem3ToChange(hold3)).dispChar.Load()
