@@ -356,10 +356,10 @@ Partial Public Class Form1
         token1_holeIn = False
         token2_holeIn = False
         token3_holeIn = False
-        ' Then reset the koma_hit indidator
-        komaIsHit　=　False
+        ' Then reset the koma_hit indicator
+        komaIsHit = False
         ' Then reset the warp indicator
-        isWarped　=　False
+        isWarped = False
     End Sub
     ''' <summary>
     ''' Copies the seven flags of each cell from the display arrays into the buffers. dispChar is
@@ -474,7 +474,7 @@ Partial Public Class Form1
         Label25.Text = "Not yet in"
         totalNumOfHoleIn = 0
         Label44.Text = "undiced"
-        komaLane　=　1
+        komaLane = 1
         komaLaneOfMe = komaLane
         newlyFromDifferentLane1 = False
         newlyFromDifferentLane2 = False
